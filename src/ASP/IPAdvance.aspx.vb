@@ -816,7 +816,8 @@ Public Class ip_ipadvance_aspx
         ' Nothing is rendered while Visible is False, so server code must turn the label on before
         ' a cancel message can appear.
         ctl.Visible = False
-        DirectCast(ctl, IAttributeAccessor).SetAttribute("style", "color: Red; text-align: left;" & vbCrLf & "                                                            padding-right: 2%; font-size: 14px; padding-left: 3%; box-shadow: 8px 2px 7px -3px rgba(121,139,145,0.99);" & vbCrLf & "                                                            border-radius: 18px; text-align: center; border: solid 1.5px; border-color: rgb(240, 240, 240);" & vbCrLf & "                                                            padding-left: 2%; padding-bottom: 1%; padding-top: 1%; margin-right: 30%; -webkit-linear-gradient(top, #ffffff 1%,#eaeaea 100%);")
+        ' Each style property is named once: Mono throws on a repeated one, and the browser applied the later values.
+        DirectCast(ctl, IAttributeAccessor).SetAttribute("style", "color: Red;" & vbCrLf & "                                                            padding-right: 2%; font-size: 14px; box-shadow: 8px 2px 7px -3px rgba(121,139,145,0.99);" & vbCrLf & "                                                            border-radius: 18px; text-align: center; border: solid 1.5px; border-color: rgb(240, 240, 240);" & vbCrLf & "                                                            padding-left: 2%; padding-bottom: 1%; padding-top: 1%; margin-right: 30%; -webkit-linear-gradient(top, #ffffff 1%,#eaeaea 100%);")
         Dim parser As IParserAccessor = ctl
         parser.AddParsedSubObject(New LiteralControl(vbCrLf & "                                                        "))
         Return ctl
