@@ -9,7 +9,7 @@ Partial Class IP_IPAdvance
     Dim _SettingsBLL As New SettingsBLL()
     Dim _HospSettingDto As New HospitalSettingsDto()
     Private _genFun As New GenFunction
-    Dim decimalCount As Decimal
+    Dim decimalCount As Decimal = New HospitalBLL().Retrieve(New Criteria())(0).HospitalDecimal
     Dim _HospitalDto As New HospitalDto()
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
@@ -660,7 +660,7 @@ Partial Class IP_IPAdvance
         dto.AdvNO = advno.InnerText
         dto.CN_CODE = Session("IpCounter").ToString()
         dto.SLNO = hdnarslno.Value
-        dto.CCAuthCode = hdnauthcode.Value
+        dto.CCAuthCode = txtAuthCode.Text
         dto.US_CODE = Session("UserCode").ToString()
         Dim dt As DateTime
         Dim dt1 As DateTime

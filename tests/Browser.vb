@@ -7,7 +7,7 @@ Imports System.Text.RegularExpressions
 ''' sign-in stand-in, keeps the session cookie, reads the form of the page it got and posts it back.
 ''' </summary>
 Public Class Browser
-    Public Shared ReadOnly Url As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8091")
+    Public Shared ReadOnly Url As String = If(Environment.GetEnvironmentVariable("SITE_URL"), "http://127.0.0.1:8095")
     Private ReadOnly _client As HttpClient
     Public Html As String
     Public Location As String
