@@ -201,7 +201,7 @@ Partial Class IP_IPAdvance
     End Function
 
     Private Sub Clear()
-        imgPhoto.ImageUrl = "../Img/nophoto.png"
+        imgPhoto.ImageUrl = "../img/nophoto.png"
         ptname.Value = ""
         txtPatientID.Text = ""
         gender.Value = ""

@@ -132,10 +132,8 @@ Module StringResource
                 w.Write(CByte(0))
             End While
             w.Flush()
-            Dim bytes As Byte() = stream.ToArray()
-            If File.Exists(target) AndAlso File.ReadAllBytes(target).SequenceEqual(bytes) Then Return
             Directory.CreateDirectory(Path.GetDirectoryName(Path.GetFullPath(target)))
-            File.WriteAllBytes(target, bytes)
+            File.WriteAllBytes(target, stream.ToArray())
         End Using
     End Sub
 
