@@ -13,7 +13,7 @@ Namespace Cylaza.Mediware.CAS.Core
         End Function
 
         Public Function GetAdvDate() As String
-            Return DateTime.Now.ToString("dd/MM/yyyy hh:mm:ss tt", CultureInfo.InvariantCulture)
+            Return New OPAdvanceBLL().GetAdvDate()
         End Function
 
         Public Function GetAdvNo(ByVal ipCounter As String) As String
