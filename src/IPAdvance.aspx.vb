@@ -321,7 +321,7 @@ Partial Class IP_IPAdvance
                 dto.ARC_HOSBKCCODE = DdlDepositBank.SelectedValue 'Depositing Bank code
             End If
             dto.bp_code = Ddlbankpayment.SelectedValue
-            dto.ARC_HOSBKCCODE = DdlDepositBank.SelectedValue
+            If dto.ARC_HOSBKCCODE Is Nothing Then dto.ARC_HOSBKCCODE = DdlDepositBank.SelectedValue
             dto.CardName = txtCreditCardName.Text
             dto.AdvReciept = txtReceiptNo.Text
 
@@ -389,6 +389,7 @@ Partial Class IP_IPAdvance
             Return Setvalue
         Catch ex As Exception
             _genFun.AddToLogFile("Method : " & System.Reflection.MethodBase.GetCurrentMethod().Name & " , Exception: " & ex.Message & " Exception Path : " & System.Web.HttpContext.Current.Request.RawUrl, ex, "", "")
+            Return "False"
         End Try
     End Function
 
@@ -706,7 +707,7 @@ Partial Class IP_IPAdvance
         End If
         dto.bp_code = Ddlbankpayment.SelectedValue
 
-        dtoApplog.APC_MODULE = "OP"
+        dtoApplog.APC_MODULE = "IP"
         dtoApplog.APC_DOCNO = advno.InnerText
         dtoApplog.APD_DOCDATE = CDate(CDate(advdate.InnerText).ToString("dd/MM/yyyy hh:mm:ss tt"))
         dtoApplog.APC_TYPE = "ADVANCE"
@@ -955,6 +956,7 @@ Partial Class IP_IPAdvance
 
                 If Convert.ToDouble(chkcashclosed) > 0 Then
                     _genFun.RunScript(Me, "ShowError1('Warning','Cash close done. Cannot edit');", False)
+                    btSave.Visible = False
                 End If
 
                 txtDescription.InnerText = dt.Rows(0)("ARC_DESCRIPTION").ToString()
