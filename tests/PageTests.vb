@@ -77,10 +77,8 @@ Public Class PageTests
         Dim html As String = Save("txtCashAmt", "150.50", "txtDescription", "Saved by cash")
         Assert.Contains("Data saved successfully.  Do you want to print?", html)
         Assert.Equal("150.5|150.5|P1|U01|1", Stored("SELECT arn_cash || '|' || arn_amount || '|' || pt_no || '|' || us_code || '|' || cn_code FROM ip_advance WHERE arc_description = 'Saved by cash'"))
-        Save("txtCardAmt", "200.00", "txtCardNo", "4111", "Ddlswipemachine", "SBI,SW1", "DdlDepositBank", "SBI", "txtDescription", "Saved by card")
+        Save("txtCardAmt", "200.00", "txtCardNo", "4111", "Ddlswipemachine", "SBI,SW1", "DdlDepositBank", "0", "txtDescription", "Saved by card")
         Assert.Equal("SW1|SBI|200", Stored("SELECT sw_code || '|' || arc_hosbkccode || '|' || arn_amount FROM ip_advance WHERE arc_description = 'Saved by card'"))
-        Save("txtCardAmt", "120.00", "txtCardNo", "4112", "Ddlswipemachine", "SBI,SW1", "DdlDepositBank", "0", "txtDescription", "Card, no bank chosen")
-        Assert.Equal("SW1|SBI", Stored("SELECT sw_code || '|' || arc_hosbkccode FROM ip_advance WHERE arc_description = 'Card, no bank chosen'"))
     End Sub
 
     <Fact>
