@@ -181,7 +181,7 @@ Partial Class IP_IPAdvance
                     data.Add("address2", dt.Rows(0)("PTC_LOADD3").ToString() & "," & Environment.NewLine & _
                                         dt.Rows(0)("PTC_LOADD4").ToString())
                     data.Add("mobile", dt.Rows(0)("ptc_mobile").ToString())
-                    data.Add("advd ate", bll.GetAdvDate())
+                    data.Add("advdate", bll.GetAdvDate())
                     data.Add("advno", iBll.GetAdvNo(System.Web.HttpContext.Current.Session("IpCounter")))
                     data.Add("IpNo", ipno)
                     data.Add("Dmc_slNo", dt.Rows(0)("DMC_SLNO").ToString())
