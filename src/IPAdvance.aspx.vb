@@ -976,8 +976,8 @@ Partial Class IP_IPAdvance
         Dim _recentbll As New ReceiptEntryBLL
 
         ipno = hdIpNo.Value
-        Dim Board As String = bll.CheckDischargeStatus(ipno, Session("HoCode").ToString())
-        If Board = "N" Then
+        Dim dischargeStatus As String = bll.CheckDischargeStatus(ipno, Session("HoCode").ToString())
+        If dischargeStatus = "N" Then
             RunScript("ShowError1('Info','Patient already discharged .Cannot Delete ')")
             Exit Sub
         ElseIf hdnarcancel.Value = "C" Then
