@@ -394,7 +394,7 @@ Partial Class IP_IPAdvance
     End Function
 
     Private Sub RunScript(ByVal Script As String)
-        System.Web.UI.ScriptManager.RegisterClientScriptBlock(Me, Me.[GetType](), (Date.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500))), Script, True)
+        System.Web.UI.ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), (Date.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(1500))), Script, True)
     End Sub
 
     Protected Sub btnadvsav_ServerClick(sender As Object, e As EventArgs) Handles btnadvsav.ServerClick
@@ -1009,7 +1009,7 @@ Partial Class IP_IPAdvance
             Me.advdate.InnerText = bll.GetAdvDate()
             advno.InnerText = bll.GetAdvNo(Session("IpCounter"))
             Dim alert As String = "ShowError1('Info','Data deleted successfully ')"
-            System.Web.UI.ScriptManager.RegisterClientScriptBlock(Me, Me.[GetType](), (Date.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(10))), alert, True)
+            System.Web.UI.ScriptManager.RegisterClientScriptBlock(Me, Me.GetType(), (Date.Now.ToString("yyyyMMddHHmmss") + CStr(Rnd(10))), alert, True)
 
             btnPrint.Visible = False
             BtDelete.Visible = False
