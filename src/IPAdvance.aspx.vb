@@ -14,8 +14,6 @@ Partial Class IP_IPAdvance
 
     Protected Sub Page_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
         Dim bll As New IPAdmissionBLL
-        Dim Swcode As String = ""
-        Swcode = hfswcode.Value
         Try
             If Not IsPostBack Then
                 If (Not IsNothing(Request("from"))) AndAlso Request("from") = "BE" Then
@@ -64,9 +62,6 @@ Partial Class IP_IPAdvance
             objGenFun.CheckSession()
             lblCancel.Visible = False
 
-            Dim SrvDate As String = bll.GetAdvDate()
-            Dim Sdate As DateTime
-            _genFun.ConvertToDate(SrvDate, Sdate, "dd/MM/yyyy hh:mm:ss tt")
             advdate.InnerText = CDate(bll.GetAdvDate()).ToString("dd/MM/yyyy hh:mm:ss tt")
             advno.InnerText = bll.GetAdvNo(ipcounter.ToString())
 
@@ -308,8 +303,6 @@ Partial Class IP_IPAdvance
                 dto.sw_code = Ddlswipemachine.SelectedValue
                 Dim str As String = Ddlswipemachine.SelectedValue.ToString()
                 Dim words As String() = str.Split(New Char() {","c})
-                Dim part1 As String = words(0)
-                Dim part2 As String = words(1)
                 If words.Length > 0 Then
                     dto.ARC_HOSBKCCODE = words(0) 'Depositing Bank code
                     dto.sw_code = words(1)
@@ -405,7 +398,6 @@ Partial Class IP_IPAdvance
         Dim advCheqDateString As String
         Dim advCardExpDate As DateTime
         Dim advCardExpDateString As String
-        Dim _recentbll As New ReceiptEntryBLL
 
         RunScript("PreventText();dateload();")
 
@@ -666,14 +658,14 @@ Partial Class IP_IPAdvance
         Dim dt As DateTime
         Dim dt1 As DateTime
         dt = DateTime.Now
-        Dim isSuccesss As Boolean = DateTime.TryParseExact(dt.ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InstalledUICulture), "dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal, dt1)
+        DateTime.TryParseExact(dt.ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InstalledUICulture), "dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal, dt1)
         dto.AdvDate = dt1.ToString("dd/MM/yyyy hh:mm:ss tt")
 
         dto.FinYear = hdnFinYear.Value
         dto.ARN_NEFT = FormatNumber(Convert.ToDouble(IIf(Not txtBanktnsfrAmnt.Text = "", txtBanktnsfrAmnt.Text, 0)), decimalCount)
         dto.ARC_NEFTREFNO = txtReferenceNo.Text
 
-        Dim dSuccess As Boolean = DateTime.TryParseExact(CDate(advdate.InnerText).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InstalledUICulture), "dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal, dt1)
+        DateTime.TryParseExact(CDate(advdate.InnerText).ToString("dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InstalledUICulture), "dd/MM/yyyy hh:mm:ss tt", System.Globalization.CultureInfo.InvariantCulture, System.Globalization.DateTimeStyles.AdjustToUniversal, dt1)
         dtoApplog.APD_DOCDATE = CDate(dt1.ToString("dd/MM/yyyy hh:mm:ss tt"))
 
         Dim vTdate As DateTime
@@ -693,8 +685,6 @@ Partial Class IP_IPAdvance
             dto.sw_code = Ddlswipemachine.SelectedValue
             Dim str As String = Ddlswipemachine.SelectedValue.ToString()
             Dim words As String() = str.Split(New Char() {","c})
-            Dim part1 As String = words(0)
-            Dim part2 As String = words(1)
             If words.Length > 0 Then
                 dto.ARC_HOSBKCCODE = words(0) 'Depositing Bank code
                 dto.sw_code = words(1)
@@ -823,7 +813,6 @@ Partial Class IP_IPAdvance
                 advno.InnerText = dt.Rows(0)("AR_no").ToString()
                 advdate.InnerText = dt.Rows(0)("ARD_DATE").ToString()
                 lbladmdate.Value = dt.Rows(0)("IPD_DATE").ToString()
-                Dim strAdvAmt As String = dt.Rows(0)("ARN_AMOUNT").ToString().Replace(",", "")
                 advtotal.InnerText = FormatNumber(dt.Rows(0)("ARN_AMOUNT").ToString().Replace(",", ""), decimalCount)
 
                 hdnapcbefore.Value = FormatNumber(dt.Rows(0)("ARN_AMOUNT").ToString(), decimalCount)
@@ -892,9 +881,6 @@ Partial Class IP_IPAdvance
                     txtTransferDate.Text = ""
                     txtReferenceNo.Text = ""
                 End If
-
-                Dim arnneft As Double
-                arnneft = Convert.ToDouble(IIf(IsDBNull(dt.Rows(0)("arN_NEFT")), "0", dt.Rows(0)("arN_NEFT")))
 
                 DdlDepositBank.SelectedValue = dt.Rows(0)("arC_HOSBKCCODE").ToString()
                 txtBanktnsfrAmnt.Text = FormatNumber(IIf(IsDBNull(dt.Rows(0)("arN_NEFT")), "0", dt.Rows(0)("arN_NEFT")).ToString())
@@ -1033,8 +1019,6 @@ Partial Class IP_IPAdvance
 
         HospDto = hospitalBll.Retrieve(criteria)(0)
         decimalCount = HospDto.HospitalDecimal
-
-        Dim ipcounter As String = Session("IpCounter")
 
         Dim strIpno As String = hdIpNo.Value
 
