@@ -263,7 +263,7 @@ Public Class ip_ipadvance_aspx
         DirectCast(ctl, IAttributeAccessor).SetAttribute("placeholder", "PatientID")
         DirectCast(ctl, IAttributeAccessor).SetAttribute("Style", "width: 150px;" & vbCrLf & "                                        font-size: 16px;")
         ' Puts the patient ID field first in the tab order.
-        ctl.TabIndex = CShort(1)
+        ctl.TabIndex = 1
         ' MaxLength only renders a browser limit of 10 characters. Server code receives whatever
         ' is actually posted.
         ctl.MaxLength = 10
